@@ -30,6 +30,7 @@ Module Module4
     Sub RefreshData()
         Dim MsgText = "Do you want to continue?"
         Dim MsgTitle = "Powerbi Data-Refresh"
+        Dim ExesList As Process()
         ' Answering No closes the form without starting anything.
         Dim Reply = MsgBox(MsgText, vbQuestion + vbYesNo, MsgTitle)
         Select Case Reply
@@ -51,7 +52,7 @@ Module Module4
                         ' winscp process on the machine also keeps this loop waiting.
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("winscp")
+                            ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         ' The log entry is written only after the downloads are done and
                         ' before any loader starts.
@@ -72,7 +73,7 @@ Module Module4
                         ' after every dtexec process on the machine has exited.
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("dtexec")
+                            ExesList = Process.GetProcessesByName("dtexec")
                         Loop While ExesList.Count > 0
 
                     Case = "podata"
@@ -83,7 +84,7 @@ Module Module4
 
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("winscp")
+                            ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         PerServerExcel()
                         wait2(5)
@@ -95,7 +96,7 @@ Module Module4
                         dd = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_podata.dtsx""", 1)
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("dtexec")
+                            ExesList = Process.GetProcessesByName("dtexec")
                         Loop While ExesList.Count > 0
 
                     Case = "PK"
@@ -104,7 +105,7 @@ Module Module4
                         winscpPK_full()
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("winscp")
+                            ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         PerServerExcel()
                         wait2(5)
@@ -122,7 +123,7 @@ Module Module4
                         cc = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_ping.dtsx""", 1)
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("dtexec")
+                            ExesList = Process.GetProcessesByName("dtexec")
                         Loop While ExesList.Count > 0
 
                     Case = "SG"
@@ -130,7 +131,7 @@ Module Module4
                         winscpSG()
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("winscp")
+                            ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         PerServerExcel()
                         wait2(5)
@@ -150,7 +151,7 @@ Module Module4
                         x3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_metric_report.dtsx""", 1)
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("dtexec")
+                            ExesList = Process.GetProcessesByName("dtexec")
                         Loop While ExesList.Count > 0
 
                     Case = "SGP04"
@@ -160,7 +161,7 @@ Module Module4
                         winscpSGP04()
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("winscp")
+                            ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         Dim mm2 As String
                         mm2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_powerbidata.dtsx""", 1)
@@ -168,7 +169,7 @@ Module Module4
                         ll2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_carrierdata.dtsx""", 1)
                         Do
                             wait2(5)
-                            Dim ExesList = Process.GetProcessesByName("dtexec")
+                            ExesList = Process.GetProcessesByName("dtexec")
                         Loop While ExesList.Count > 0
 
                 End Select
