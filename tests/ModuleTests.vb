@@ -5,8 +5,6 @@ Imports Xunit
 ' Module3's transfer batches and Module4's pk_product, called in run/ as the program calls them.
 Public Class ModuleTests
 
-    Const TransferLine = "winscp /script=C:\Users\appuser\Desktop\WINSCP_Packages\"
-
     <Fact>
     Sub Runwinscp_StartsItsScriptsTogether()
         AssertStartsTogether(AddressOf Runwinscp, "China", "PK", "SG1", "SGP04")
@@ -33,8 +31,7 @@ Public Class ModuleTests
         Loop
         ' Started one after another, they would take six seconds each.
         Assert.InRange(clock.Elapsed.TotalSeconds, 6, 11)
-        Assert.Equal(names.Select(Function(n) TransferLine & n & ".txt").OrderBy(Function(l) l, StringComparer.Ordinal),
-                     CallsLog().OrderBy(Function(l) l, StringComparer.Ordinal))
+        Assert.Equal(Sorted(names.Select(Function(n) TransferLine & n & ".txt")), Sorted(CallsLog()))
     End Sub
 
     <Fact>

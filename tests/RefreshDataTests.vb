@@ -3,7 +3,6 @@ Imports Xunit
 ' The program started in run/ as the README starts it, its dialogs answered through xdotool.
 Public Class RefreshDataTests
 
-    Const TransferLine = "winscp /script=C:\Users\appuser\Desktop\WINSCP_Packages\"
     Const PackageLine = "dtexec /f C:\Users\appuser\Desktop\SSIS_Packages\"
     Const Stuffs = "C:\Users\appuser\Desktop\Stuffs\"
 
@@ -11,10 +10,8 @@ Public Class RefreshDataTests
     Sub AnsweredNo_ClosesAndStartsNothing()
         Using program = StartProgram()
             AnswerContinue("n")
-            Assert.True(program.WaitForExit(20000))
+            AssertEndsHavingStartedNothing(program)
         End Using
-        Assert.Empty(CallsLog())
-        Assert.Empty(Process.GetProcessesByName("winscp"))
     End Sub
 
     <Fact>
@@ -22,10 +19,8 @@ Public Class RefreshDataTests
         Using program = StartProgram()
             AnswerContinue("Return")
             AnswerServer("cn")
-            Assert.True(program.WaitForExit(20000))
+            AssertEndsHavingStartedNothing(program)
         End Using
-        Assert.Empty(CallsLog())
-        Assert.Empty(Process.GetProcessesByName("winscp"))
     End Sub
 
     <Theory>
@@ -53,8 +48,10 @@ Public Class RefreshDataTests
         Assert.Equal(Sorted(packageLines), Sorted(log.Skip(transferLines.Length + excelLines.Length)))
     End Sub
 
-    Private Function Sorted(lines As IEnumerable(Of String)) As String()
-        Return lines.OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
-    End Function
+    Private Sub AssertEndsHavingStartedNothing(program As Process)
+        Assert.True(program.WaitForExit(20000))
+        Assert.Empty(CallsLog())
+        Assert.Empty(Process.GetProcessesByName("winscp"))
+    End Sub
 
 End Class

@@ -7,6 +7,8 @@ Imports Xunit
 
 Module WorkFolder
 
+    Friend Const TransferLine = "winscp /script=C:\Users\appuser\Desktop\WINSCP_Packages\"
+
     ReadOnly Property RunDir As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../../run"))
 
     ''' <summary>Empties calls.log and makes run/ the working folder of this process.</summary>
@@ -18,6 +20,10 @@ Module WorkFolder
     Function CallsLog() As String()
         Dim log = Path.Combine(RunDir, "calls.log")
         Return If(File.Exists(log), File.ReadAllLines(log), New String() {})
+    End Function
+
+    Function Sorted(lines As IEnumerable(Of String)) As String()
+        Return lines.OrderBy(Function(l) l, StringComparer.Ordinal).ToArray()
     End Function
 
     ''' <summary>Starts the program in run/ as the README does.</summary>
