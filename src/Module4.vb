@@ -62,13 +62,13 @@ Module Module4
                         ' Each Shell returns immediately, so all four packages run in
                         ' parallel. Their order here does not set the order in which they
                         ' finish.
-                        x = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_append_powerbidata.dtsx""", 1)
+                        x = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_append_powerbidata.dtsx""", AppWinStyle.NormalFocus)
                         Dim y As String
-                        y = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_append_carrierdata.dtsx""", 1)
+                        y = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_append_carrierdata.dtsx""", AppWinStyle.NormalFocus)
                         Dim z As String
-                        z = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_cn_epod.dtsx""", 1)
+                        z = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_cn_epod.dtsx""", AppWinStyle.NormalFocus)
                         Dim aa As String
-                        aa = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_cn_metric_report.dtsx""", 1)
+                        aa = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_cn_metric_report.dtsx""", AppWinStyle.NormalFocus)
                         ' This loop waits the same way, but on dtexec. The form closes only
                         ' after every dtexec process on the machine has exited.
                         Do
@@ -89,11 +89,11 @@ Module Module4
                         PerServerExcel()
                         wait2(5)
                         Dim bb As String
-                        bb = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_podata_append.dtsx""", 1)
+                        bb = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\cn_podata_append.dtsx""", AppWinStyle.NormalFocus)
                         Dim cc As String
-                        cc = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_podata.dtsx""", 1)
+                        cc = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_podata.dtsx""", AppWinStyle.NormalFocus)
                         Dim dd As String
-                        dd = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_podata.dtsx""", 1)
+                        dd = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_podata.dtsx""", AppWinStyle.NormalFocus)
                         Do
                             wait2(5)
                             ExesList = Process.GetProcessesByName("dtexec")
@@ -110,17 +110,17 @@ Module Module4
                         PerServerExcel()
                         wait2(5)
                         Dim x1 As String
-                        x1 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_powerbidata.dtsx""", 1)
+                        x1 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_powerbidata.dtsx""", AppWinStyle.NormalFocus)
                         Dim y1 As String
-                        y1 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_carrierdata.dtsx""", 1)
+                        y1 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_carrierdata.dtsx""", AppWinStyle.NormalFocus)
                         Dim z2 As String
-                        z2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_shipment_cancelled.dtsx""", 1)
+                        z2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_shipment_cancelled.dtsx""", AppWinStyle.NormalFocus)
                         Dim aa As String
-                        aa = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_shipment_relay.dtsx""", 1)
+                        aa = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_shipment_relay.dtsx""", AppWinStyle.NormalFocus)
                         Dim bb As String
-                        bb = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_cancelled_shipment_relay.dtsx""", 1)
+                        bb = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_cancelled_shipment_relay.dtsx""", AppWinStyle.NormalFocus)
                         Dim cc As String
-                        cc = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_ping.dtsx""", 1)
+                        cc = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_pk_ping.dtsx""", AppWinStyle.NormalFocus)
                         Do
                             wait2(5)
                             ExesList = Process.GetProcessesByName("dtexec")
@@ -136,19 +136,19 @@ Module Module4
                         PerServerExcel()
                         wait2(5)
                         Dim w2 As String
-                        w2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_powerbidata.dtsx""", 1)
+                        w2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_powerbidata.dtsx""", AppWinStyle.NormalFocus)
                         Dim l2 As String
-                        l2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_carrierdata.dtsx""", 1)
+                        l2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_carrierdata.dtsx""", AppWinStyle.NormalFocus)
                         Dim y2 As String
-                        y2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_reservation.dtsx""", 1)
+                        y2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_reservation.dtsx""", AppWinStyle.NormalFocus)
                         Dim l3 As String
-                        l3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_driverstatus.dtsx""", 1)
+                        l3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_driverstatus.dtsx""", AppWinStyle.NormalFocus)
                         Dim z3 As String
-                        z3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_epod.dtsx""", 1)
+                        z3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_epod.dtsx""", AppWinStyle.NormalFocus)
                         Dim y3 As String
-                        y3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_liquidity.dtsx""", 1)
+                        y3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_liquidity.dtsx""", AppWinStyle.NormalFocus)
                         Dim x3 As String
-                        x3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_metric_report.dtsx""", 1)
+                        x3 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_sg_metric_report.dtsx""", AppWinStyle.NormalFocus)
                         Do
                             wait2(5)
                             ExesList = Process.GetProcessesByName("dtexec")
@@ -164,9 +164,9 @@ Module Module4
                             ExesList = Process.GetProcessesByName("winscp")
                         Loop While ExesList.Count > 0
                         Dim mm2 As String
-                        mm2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_powerbidata.dtsx""", 1)
+                        mm2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_powerbidata.dtsx""", AppWinStyle.NormalFocus)
                         Dim ll2 As String
-                        ll2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_carrierdata.dtsx""", 1)
+                        ll2 = Shell("C:\Program Files (x86)\Microsoft SQL Server\140\DTS\Binn\dtexec.exe /f ""C:\Users\appuser\Desktop\SSIS_Packages\ssis_uat_carrierdata.dtsx""", AppWinStyle.NormalFocus)
                         Do
                             wait2(5)
                             ExesList = Process.GetProcessesByName("dtexec")
